@@ -15,8 +15,8 @@ Imports System.Security.Principal
         Dim dir As String = Context.Parameters("dir")
         Dim di As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(dir)
         Dim dirSec As DirectorySecurity = di.GetAccessControl()
-        Dim everyoneSid = New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, Nothing)
-        Dim theFilePolicy As New FileSystemAccessRule(everyoneSid.Translate(GetType(NTAccount)), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
+        Dim usersSid = New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, Nothing)
+        Dim theFilePolicy As New FileSystemAccessRule(usersSid.Translate(GetType(NTAccount)), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
         dirSec.AddAccessRule(theFilePolicy)
         di.SetAccessControl(dirSec)
 
